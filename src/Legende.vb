@@ -7,6 +7,7 @@ Imports Lib_Module
 ''' is drawn only through Schreibe_Legende, which sets them first.
 ''' </summary>
 Public Class Legende
+    Inherits Lib_Global
     ''' <summary>
     ''' Shared by all drawing methods. Each method sets the font, position, alignment and back brush
     ''' it needs, and anything it does not set carries over from the text drawn before.

@@ -13,19 +13,19 @@ Module Lib_Module
 
     Public modGlobalLib As New Lib_Global
 
-    Public fntMyÜberschrift As New XFont("Arial", 16, XFontStyle.Bold)
+    Public fntMyÜberschrift As New XFont("Arial", 16, XFontStyleEx.Bold)
 
     ''' <summary>
     ''' Definition der Standard Schriftarten
     ''' </summary>
-    Public fntMyKapitel As New XFont("Arial", 12, XFontStyle.Bold)
-    Public fntMySeitenZahl As New XFont("Arial", 8, XFontStyle.Regular)
-    Public fntMyBildUnterschrift As New XFont("Arial", 8, XFontStyle.Italic)
-    Public fntMyTextFett As New XFont("Arial", 10, XFontStyle.Bold)
-    Public fntMyText As New XFont("Arial", 10, XFontStyle.Regular)
-    Public fntMyFußZeile As New XFont("Arial", 9, XFontStyle.Regular)
-    Public fntMyFußZeileFett As New XFont("Arial", 9, XFontStyle.Bold)
-    Public fntMyKopfZeile As New XFont("Arial", 8, XFontStyle.Regular)
+    Public fntMyKapitel As New XFont("Arial", 12, XFontStyleEx.Bold)
+    Public fntMySeitenZahl As New XFont("Arial", 8, XFontStyleEx.Regular)
+    Public fntMyBildUnterschrift As New XFont("Arial", 8, XFontStyleEx.Italic)
+    Public fntMyTextFett As New XFont("Arial", 10, XFontStyleEx.Bold)
+    Public fntMyText As New XFont("Arial", 10, XFontStyleEx.Regular)
+    Public fntMyFußZeile As New XFont("Arial", 9, XFontStyleEx.Regular)
+    Public fntMyFußZeileFett As New XFont("Arial", 9, XFontStyleEx.Bold)
+    Public fntMyKopfZeile As New XFont("Arial", 8, XFontStyleEx.Regular)
 
     ''' <summary>
     ''' Left indent in points, used as the X of logo, rules and text.

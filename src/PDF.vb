@@ -27,6 +27,14 @@ Public Class PDF
     Public Event Schaltpläne_Fertig()
 
     ''' <summary>
+    ''' Registers the fonts before the first XFont is made, which the field initialisers of this
+    ''' class already do.
+    ''' </summary>
+    Shared Sub New()
+        PdfSharp.Fonts.GlobalFontSettings.FontResolver = New Schriftarten
+    End Sub
+
+    ''' <summary>
     ''' Aufruf bei Programmstart
     ''' </summary>
     Public Sub New(strAppPath As String)

@@ -44,8 +44,8 @@ Class PDF_Datenblatt
 
     Private lstMyPenLinie As New List(Of XPen)
     Private lstMyBrush As New List(Of XBrush)
-    Private lstMyLogos As New List(Of Drawing.Image)
-    Private lstMyBalken As New List(Of Drawing.Image)
+    Private lstMyLogos As New List(Of System.Drawing.Image)
+    Private lstMyBalken As New List(Of System.Drawing.Image)
 
     Private penTabelleRahmen As New XPen(XColor.FromArgb(objMyFarben.HyGrau.R, objMyFarben.HyGrau.G, objMyFarben.HyGrau.B), 0.5F)
     Private brushMyText As New XSolidBrush(XColor.FromArgb(objMyFarben.Schwarz80.R, objMyFarben.Schwarz80.G, objMyFarben.Schwarz80.B))
@@ -217,7 +217,7 @@ Class PDF_Datenblatt
                     ' cannot be deleted only produces a message, and the run continues.
                     If InStr(strFile, ".pdf") > 0 Then
                         Try
-                            IO.File.Delete(strFile)
+                            System.IO.File.Delete(strFile)
                         Catch
                             MsgBox("Kann folgende Datei nicht löschen: " & strFile, MsgBoxStyle.Critical)
                         End Try
@@ -316,7 +316,7 @@ Class PDF_Datenblatt
                 For Each strFile In Directory.GetFiles(strMyDocFolder)
                     If InStr(strFile, ".pdf") > 0 Then
                         Try
-                            IO.File.Delete(strFile)
+                            System.IO.File.Delete(strFile)
                         Catch
                             MsgBox("Kann folgende Datei nicht löschen: " & strFile, MsgBoxStyle.Critical)
                         End Try
@@ -835,7 +835,7 @@ _1ms:
                 ' JPG or PDF extension anywhere in the path. The first match in directory
                 ' order wins: for "Bild.png", a file "Bild.jpg" is accepted but "Bild2.png" is
                 ' not.
-                If InStr(UCase(strFile), UCase("\" & strImageName.Split(CType(".", Char))(0)) & ".") > 0 And (InStr(UCase(strFile), UCase(".PNG")) > 0 Or InStr(UCase(strFile), UCase(".BMP")) > 0 Or InStr(UCase(strFile), UCase(".JPG")) > 0 Or InStr(UCase(strFile), UCase(".PDF")) > 0) Then
+                If InStr(UCase("\" & Path.GetFileName(strFile)), UCase("\" & strImageName.Split(CType(".", Char))(0)) & ".") > 0 And (InStr(UCase(strFile), UCase(".PNG")) > 0 Or InStr(UCase(strFile), UCase(".BMP")) > 0 Or InStr(UCase(strFile), UCase(".JPG")) > 0 Or InStr(UCase(strFile), UCase(".PDF")) > 0) Then
                     sImageSavePath = strFile
                     Exit For
                 End If
@@ -1023,7 +1023,7 @@ weiter:
             Dim gfx As XGraphics
             Dim intSeitenZahl As Integer = 1
             Dim strFilePath As String = ""
-            For Each objPage As PDF.PdfPage In .objPDFSharp.Pages
+            For Each objPage As PdfPage In .objPDFSharp.Pages
                 gfx = XGraphics.FromPdfPage(objPage)
                 ' Die Seiten mit Text bedrucken
                 ' Fußzeile

@@ -24,7 +24,7 @@ Public Class TextFormat
 		brushText = New XSolidBrush(XColor.FromArgb(Color.Black.R, Color.Black.G, Color.Black.B))
 		Alignment = XParagraphAlignment.Left
 		rectPosition = New XRect(0, 0, 10, 10)
-		objFont = New XFont("Arial", 10, XFontStyle.Regular)
+		objFont = New XFont("Arial", 10, XFontStyleEx.Regular)
 		Unterstreichen = XDashStyle.Custom
 		bZeilenumbruch = False
 

@@ -221,6 +221,7 @@ Public Class trdSchaltplan
 		If objSchalplanContainer.objDatenblatt.strName <> "" Then
 			' File name is "<name>_<language>.pdf", with any "!_" prefix kept.
 			Anhängen_Schaltplan(objSchalplanContainer.objDatenblatt.strName & "_" & strSprache & ".pdf", objSchalplanContainer)
+			lstFertig.Add(objSchalplanContainer.objDatenblatt)
 		End If
 		bitPlatine = Nothing
 		bitWasser = Nothing
