@@ -35,7 +35,8 @@ Module Hilfen
     ''' text, pdffonts its fonts, pdfimages -list its pictures.
     ''' </summary>
     Function Poppler(strBefehl As String, strDatei As String) As String
-        Dim objStart As New ProcessStartInfo(strBefehl.Split(" "c)(0), strBefehl.Substring(strBefehl.Split(" "c)(0).Length) & " """ & strDatei & """" & If(strBefehl.StartsWith("pdftotext"), " -", "")) With {
+        Dim arrBefehl As String() = (strBefehl & " ").Split({" "c}, 2)
+        Dim objStart As New ProcessStartInfo(arrBefehl(0), arrBefehl(1) & """" & strDatei & """" & If(arrBefehl(0) = "pdftotext", " -", "")) With {
             .UseShellExecute = False, .RedirectStandardOutput = True, .StandardOutputEncoding = Encoding.UTF8}
         Using objProzess = Process.Start(objStart)
             Dim strAusgabe As String = objProzess.StandardOutput.ReadToEnd()
