@@ -66,7 +66,9 @@ Public Class DatenblattTests
     End Sub
 
     Private Function Erstelle(strApp As String, Optional strUnterordner As String = "") As Boolean
+        ' As the program starts: New PDF, then the list of an earlier run.
         Dim objPDF As New PDF(strApp)
+        objPDF.PDFLst_Load()
         Dim objFertig As New TaskCompletionSource(Of Boolean)
         AddHandler objPDF.Datenblätter_Fertig, Sub(bOk) objFertig.TrySetResult(bOk)
         objPDF.Datenblatt_Create(strUnterordner)
@@ -110,16 +112,21 @@ Public Class DatenblattTests
     End Sub
 
     <Fact>
-    Sub Datenblatt_Create_eines_Ordners_verkleinert_grosse_Bilder()
+    Sub Datenblatt_Create_eines_Ordners_verkleinert_grosse_Bilder_und_ersetzt_die_Eintraege()
         Dim strApp = Programmordner()
         Dim strBilder = Path.Combine(strApp, "3_Ablage", "Produkte", "Eins")
-        ' A run for one folder follows a full run, which made the document folder.
-        Directory.CreateDirectory(Path.Combine(strApp, "Documents"))
+        ' A run for one folder follows a full run, which made the document folder and the list.
+        Assert.True(Erstelle(strApp))
+        Bild(Path.Combine(strBilder, "Bild.png"), 3000, 1000)
 
         Assert.True(Erstelle(strApp, Path.Combine(strApp, "3_Ablage", "Produkte")))
 
         Assert.Equal(New Size(1500, 500), Größe(Path.Combine(strBilder, "Bild.png")))
         Assert.Equal(New Size(800, 600), Größe(Path.Combine(strBilder, "Klein.png")))
+        Dim objGeladen As New PDF(strApp)
+        objGeladen.PDFLst_Load()
+        Dim strDE As String = strApp & "\Documents\DE_"
+        Assert.Equal(strDE & "Eins_de.pdf;" & strDE & "Zwei_de.pdf;", objGeladen.Datenblatt_Get(Nothing, "FLH-100", PDF_Dokument.Sprache.Deutsch, True))
     End Sub
 
     <Fact>

@@ -19,6 +19,7 @@ Module Beispiel
             Return 1
         End If
         objPDF = New PDF(args(0))
+        objPDF.PDFLst_Load()
         Select Case args(1)
             Case "datenblatt"
                 objPDF.Datenblatt_Create(If(args.Length > 2, args(2), ""))
@@ -28,7 +29,6 @@ Module Beispiel
                 objPDF.Datenblatt_Create()
                 objFertig.WaitOne()
             Case "suchen"
-                objPDF.PDFLst_Load()
                 Console.WriteLine(objPDF.Datenblatt_Get(Nothing, args(2), [Enum].Parse(GetType(PDF_Dokument.Sprache), args(3)), args.Length > 4 AndAlso args(4) = "alle"))
             Case "schaltplan"
                 Using fsListe As New FileStream(args(3), FileMode.Open, FileAccess.Read)
