@@ -64,16 +64,6 @@ Public Class Legende
         ' of the previous call in place.
         If enWelche = Art.Nicht_Gebraucht Then Exit Sub
 
-        ' wenn Deutschland (standard) 
-        modÜbersetzer1.Sprache = Übersetzer.Sprachen.deutsch ' Sprache einstellen
-        ' German first and English second are the defaults. Any country code not listed below,
-        ' including an empty one, keeps them. The translators keep whatever language is set here
-        ' until the next call changes it.
-        modÜbersetzer1.strCulture = "de-DE"
-
-        modÜbersetzer2.Sprache = Übersetzer.Sprachen.englisch ' Sprache einstellen
-        modÜbersetzer2.strCulture = "en-GB"
-
         ' Only these five codes change the pair. For EN the second language is French, so the two
         ' lines never show the same language twice.
         Select Case strSprache
@@ -105,6 +95,18 @@ Public Class Legende
             Case "ES" ' wenn Spanien
                 modÜbersetzer1.Sprache = Übersetzer.Sprachen.spanisch
                 modÜbersetzer1.strCulture = "es-ES"
+
+                modÜbersetzer2.Sprache = Übersetzer.Sprachen.englisch ' Sprache einstellen
+                modÜbersetzer2.strCulture = "en-GB"
+            Case Else
+                ' wenn Deutschland (standard) 
+                modÜbersetzer1.Sprache = Übersetzer.Sprachen.deutsch ' Sprache einstellen
+                ' German first and English second are the defaults. Any country code not listed
+                ' above, including an empty one, gets them. The schematic workers share the
+                ' translators, so each call sets its languages once and never passes through the
+                ' defaults. The translators keep whatever language is set here until the next call
+                ' changes it.
+                modÜbersetzer1.strCulture = "de-DE"
 
                 modÜbersetzer2.Sprache = Übersetzer.Sprachen.englisch ' Sprache einstellen
                 modÜbersetzer2.strCulture = "en-GB"
@@ -352,9 +354,13 @@ Public Class Legende
         ' InStr = 1 means the article number starts with "SL"; those articles use their own
         ' picture.
         If InStr(objMySchaltplan.strArtikelnummer, "SL") = 1 Then
-            gfxSeite.DrawImage(XImage.FromFile(strPath & "\Platine\Legende\Legende_SL_U.png"), rectAssembly)
+            Using imgLegende As XImage = XImage.FromFile(strPath & "\Platine\Legende\Legende_SL_U.png")
+                gfxSeite.DrawImage(imgLegende, rectAssembly)
+            End Using
         Else
-            gfxSeite.DrawImage(XImage.FromFile(strPath & "\Platine\Legende\Legende_U.png"), rectAssembly)
+            Using imgLegende As XImage = XImage.FromFile(strPath & "\Platine\Legende\Legende_U.png")
+                gfxSeite.DrawImage(imgLegende, rectAssembly)
+            End Using
         End If
         rectAssembly.Height = mmTopnt(60)
 
@@ -1274,9 +1280,13 @@ Public Class Legende
         rectAssembly.Width = mmTopnt(180)
         rectAssembly.Height = mmTopnt(55)
         If InStr(objMySchaltplan.strArtikelnummer, "-C") > 0 Then
-            gfxSeite.DrawImage(XImage.FromFile(strPath & "\Platine\Legende\Legende_O_Cool.png"), rectAssembly)
+            Using imgLegende As XImage = XImage.FromFile(strPath & "\Platine\Legende\Legende_O_Cool.png")
+                gfxSeite.DrawImage(imgLegende, rectAssembly)
+            End Using
         Else
-            gfxSeite.DrawImage(XImage.FromFile(strPath & "\Platine\Legende\Legende_O.png"), rectAssembly)
+            Using imgLegende As XImage = XImage.FromFile(strPath & "\Platine\Legende\Legende_O.png")
+                gfxSeite.DrawImage(imgLegende, rectAssembly)
+            End Using
         End If
         ' The frame is drawn right after the picture, so the heading and terminal texts are
         ' painted over its lines.
@@ -1582,7 +1592,9 @@ Public Class Legende
         rectAssembly.Width = mmTopnt(180)
         rectAssembly.Height = mmTopnt(55)
 
-        gfxSeite.DrawImage(XImage.FromFile(strPath & "\Leistungsteil\Legende\Legende_O.png"), rectAssembly)
+        Using imgLegende As XImage = XImage.FromFile(strPath & "\Leistungsteil\Legende\Legende_O.png")
+            gfxSeite.DrawImage(imgLegende, rectAssembly)
+        End Using
 
         sctTextFormat.objFont = fntMyTextFett
         sctTextFormat.rectPosition = rectAssembly
@@ -1791,7 +1803,7 @@ Public Class Legende
         sctTextFormat.objFont = fntMyFußZeile
         sctTextFormat.rectPosition.Height = sctTextFormat.objFont.GetHeight
         ' The supply range is a fixed string and is not translated.
-        strText = "220V-240V/1/50Hz-60Hz  " & strAmpere & "A"
+        strText = "220V-240V/1/50Hz-60Hz  " & strAmpere.Replace(",", colMyCulture1.NumberFormat.NumberDecimalSeparator) & "A"
         PDF_SchreibeText(strText, sctTextFormat, gfxSeite)
         sctTextFormat.rectPosition.Y += sctTextFormat.rectPosition.Height
         sctTextFormat.rectPosition.Y += sctTextFormat.rectPosition.Height / 3
@@ -1804,7 +1816,7 @@ Public Class Legende
 
         sctTextFormat.objFont = fntMyFußZeile
         sctTextFormat.rectPosition.Height = sctTextFormat.objFont.GetHeight
-        strText = "220V-240V/1/50Hz-60Hz  " & strAmpere2 & "A"
+        strText = "220V-240V/1/50Hz-60Hz  " & strAmpere2.Replace(".", colMyCulture2.NumberFormat.NumberDecimalSeparator) & "A"
         PDF_SchreibeText(strText, sctTextFormat, gfxSeite)
         sctTextFormat.rectPosition.Y += sctTextFormat.rectPosition.Height
 

@@ -82,6 +82,8 @@ Public Class Lib_Global
 
         ratio = CDbl(objDokContainer.imgBalken.Height / CDbl(objDokContainer.imgBalken.Width))
 
+        img.Dispose()
+        mem.Dispose()
         mem = New IO.MemoryStream
         objDokContainer.imgBalken.Save(mem, System.Drawing.Imaging.ImageFormat.Jpeg)
         mem.Seek(0, IO.SeekOrigin.Begin)
@@ -98,6 +100,7 @@ Public Class Lib_Global
         objDokContainer.gfxSeite.DrawImage(img, rectBild)
 
 
+        img.Dispose()
         img = Nothing
         mem.Close()
         mem.Dispose()

@@ -169,24 +169,27 @@ Public Class PDF
         Try
             Dim xml As New XmlSerializer(objObject.GetType())
 
-            Dim fs As New FileStream(strFileName, FileMode.Open, FileAccess.Read, FileShare.Read)
-            Dim rij As Rijndael = Rijndael.Create()
+            Using fs As New FileStream(strFileName, FileMode.Open, FileAccess.Read, FileShare.Read)
+                Dim rij As Rijndael = Rijndael.Create()
 
-            Dim cs As New CryptoStream(fs, rij.CreateDecryptor(MyKey, MyIv), CryptoStreamMode.Read)
-            Dim sr As New StreamReader(cs)
-            Dim MyStrEnc As String = ""
-            MyStrEnc = sr.ReadToEnd()
+                Dim cs As New CryptoStream(fs, rij.CreateDecryptor(MyKey, MyIv), CryptoStreamMode.Read)
+                Dim sr As New StreamReader(cs)
+                Dim MyStrEnc As String = ""
+                MyStrEnc = sr.ReadToEnd()
 
-            Dim MyArrayOrig(MyStrEnc.Length) As Byte
-            MyArrayOrig = Encoding.UTF8.GetBytes(MyStrEnc)
-            Dim ms As New MemoryStream(MyArrayOrig)
-            objObject = xml.Deserialize(ms)
+                Dim MyArrayOrig(MyStrEnc.Length) As Byte
+                MyArrayOrig = Encoding.UTF8.GetBytes(MyStrEnc)
+                Dim ms As New MemoryStream(MyArrayOrig)
+                objObject = xml.Deserialize(ms)
 
 
-            sr.Close()
-            cs.Close()
-            fs.Close()
-        Catch
+                sr.Close()
+                cs.Close()
+                fs.Close()
+            End Using
+            ' Only a missing list starts empty. A list that cannot be read goes to the caller,
+            ' so that no empty list is saved over it.
+        Catch When Not File.Exists(strFileName)
             objObject = Nothing
             objObject = New PDF_Liste
         End Try
@@ -198,7 +201,7 @@ Public Class PDF
     End Sub
 
     Private Sub objMyPDF_Datenblatt_Datenblätter_Fertig(bOk As Boolean) Handles objMyPDF_Datenblatt.Datenblätter_Fertig
-        PDFLst_Save(strMyDocFile, objMyPDF_Datenblatt.objMyLstDatenblatt)
+        bOk = PDFLst_Save(strMyDocFile, objMyPDF_Datenblatt.objMyLstDatenblatt) And bOk
         RaiseEvent Datenblätter_Fertig(bOk)
 
     End Sub
@@ -209,30 +212,34 @@ Public Class PDF
     ''' </summary>
     ''' <param name="FileName">Datei</param>
     ''' <param name="objObject">Variable, welche gespeichert werden soll</param>
-    Public Sub PDFLst_Save(ByVal FileName As String, objObject As Object)
+    ''' <returns>False, wenn die Liste nicht gespeichert werden konnte</returns>
+    Public Function PDFLst_Save(ByVal FileName As String, objObject As Object) As Boolean
         Try
             Dim xml As New XmlSerializer(objObject.GetType())
             Dim ms As New MemoryStream()
             xml.Serialize(ms, objObject)
 
-            Dim MyArrayOrig(ms.Length) As Byte
+            Dim MyArrayOrig(ms.Length - 1) As Byte
             ms.Position = 0
             ms.Read(MyArrayOrig, 0, ms.Length)
 
-            Dim fs As New FileStream(FileName, FileMode.Create)
-            Dim rij As Rijndael = Rijndael.Create()
+            Using fs As New FileStream(FileName, FileMode.Create)
+                Dim rij As Rijndael = Rijndael.Create()
 
-            Dim cs As New CryptoStream(fs, rij.CreateEncryptor(MyKey, MyIv), CryptoStreamMode.Write)
-            Dim sw As New StreamWriter(cs)
+                Dim cs As New CryptoStream(fs, rij.CreateEncryptor(MyKey, MyIv), CryptoStreamMode.Write)
+                Dim sw As New StreamWriter(cs)
 
-            sw.Write(Encoding.UTF8.GetString(MyArrayOrig))
+                sw.Write(Encoding.UTF8.GetString(MyArrayOrig))
 
-            sw.Close()
-            cs.Close()
-            fs.Close()
+                sw.Close()
+                cs.Close()
+                fs.Close()
+            End Using
+            PDFLst_Save = True
         Catch
+            PDFLst_Save = False
         End Try
-    End Sub
+    End Function
 
 #End Region
 

@@ -97,8 +97,9 @@ Class PDF_Datenblatt
         lstMyBalken.Add(My.Resources.Balken_unten_gelb_255_221_0)
     End Sub
     Private Sub Thrd_Progress(sender As Thread, intProgressValue As Integer)
-        intMyAnzFertig += 1
-        RaiseEvent ReportProgressSchaltpläne(intMyAnzFertig)
+        ' Seven workers report at once, so the count is raised atomically.
+        Dim intAnzahl As Integer = Interlocked.Increment(intMyAnzFertig)
+        RaiseEvent ReportProgressSchaltpläne(intAnzahl)
     End Sub
     ''' <summary>
     ''' Starts one worker per group (ADIABAT, FLH, FLP, SLH, SLE, MSE, FLE), each writing to
@@ -107,6 +108,7 @@ Class PDF_Datenblatt
     ''' </summary>
     Private Sub Thrd_Schaltplan()
         bMyStop = False
+        intMyAnzFertig = 0
         lstThrSchaltpläne = New List(Of trdSchaltplan)
         lstThrSchaltpläne.Add(New trdSchaltplan)
         lstThrSchaltpläne.Last.strOrdnerArbeiten = strMySchaltplanFolder
@@ -118,10 +120,10 @@ Class PDF_Datenblatt
         lstThrSchaltpläne.Last.imgLogo = lstMyLogos(0).Clone
         lstThrSchaltpläne.Last.objBrushText = New XSolidBrush(XColors.Black)
         lstThrSchaltpläne.Last.objXPen = New XPen(XColor.FromArgb(objMyFarben.HyGrün.R, objMyFarben.HyGrün.G, objMyFarben.HyGrün.B), 1)
-        lstThrSchaltpläne.Last._Start({"LPS", "HPS", strMySpracheSchaltplan, "none"}, lstMySchaltpläne)
         ' Progress events are raised on the worker threads, so Thrd_Progress and any handler
         ' of ReportProgressSchaltpläne run there as well.
         AddHandler lstThrSchaltpläne.Last.e_ReportProgressGesamt, AddressOf Thrd_Progress
+        lstThrSchaltpläne.Last._Start({"LPS", "HPS", strMySpracheSchaltplan, "none"}, lstMySchaltpläne)
 
         lstThrSchaltpläne.Add(New trdSchaltplan)
         lstThrSchaltpläne.Last.strOrdnerArbeiten = strMySchaltplanFolder
@@ -131,8 +133,8 @@ Class PDF_Datenblatt
         lstThrSchaltpläne.Last.imgLogo = lstMyLogos(0).Clone
         lstThrSchaltpläne.Last.objBrushText = New XSolidBrush(XColors.Black)
         lstThrSchaltpläne.Last.objXPen = New XPen(XColor.FromArgb(objMyFarben.HyGrün.R, objMyFarben.HyGrün.G, objMyFarben.HyGrün.B), 1)
-        lstThrSchaltpläne.Last._Start({"FLH", "none", strMySpracheSchaltplan, "none"}, lstMySchaltpläne)
         AddHandler lstThrSchaltpläne.Last.e_ReportProgressGesamt, AddressOf Thrd_Progress
+        lstThrSchaltpläne.Last._Start({"FLH", "none", strMySpracheSchaltplan, "none"}, lstMySchaltpläne)
 
         lstThrSchaltpläne.Add(New trdSchaltplan)
         lstThrSchaltpläne.Last.strOrdnerArbeiten = strMySchaltplanFolder
@@ -142,8 +144,8 @@ Class PDF_Datenblatt
         lstThrSchaltpläne.Last.imgLogo = lstMyLogos(0).Clone
         lstThrSchaltpläne.Last.objBrushText = New XSolidBrush(XColors.Black)
         lstThrSchaltpläne.Last.objXPen = New XPen(XColor.FromArgb(objMyFarben.HyGrün.R, objMyFarben.HyGrün.G, objMyFarben.HyGrün.B), 1)
-        lstThrSchaltpläne.Last._Start({"FLP", "none", strMySpracheSchaltplan, "none"}, lstMySchaltpläne)
         AddHandler lstThrSchaltpläne.Last.e_ReportProgressGesamt, AddressOf Thrd_Progress
+        lstThrSchaltpläne.Last._Start({"FLP", "none", strMySpracheSchaltplan, "none"}, lstMySchaltpläne)
 
         lstThrSchaltpläne.Add(New trdSchaltplan)
         lstThrSchaltpläne.Last.strOrdnerArbeiten = strMySchaltplanFolder
@@ -153,8 +155,8 @@ Class PDF_Datenblatt
         lstThrSchaltpläne.Last.imgLogo = lstMyLogos(0).Clone
         lstThrSchaltpläne.Last.objBrushText = New XSolidBrush(XColors.Black)
         lstThrSchaltpläne.Last.objXPen = New XPen(XColor.FromArgb(objMyFarben.HyGrün.R, objMyFarben.HyGrün.G, objMyFarben.HyGrün.B), 1)
-        lstThrSchaltpläne.Last._Start({"SLH", "none", strMySpracheSchaltplan, "none"}, lstMySchaltpläne)
         AddHandler lstThrSchaltpläne.Last.e_ReportProgressGesamt, AddressOf Thrd_Progress
+        lstThrSchaltpläne.Last._Start({"SLH", "none", strMySpracheSchaltplan, "none"}, lstMySchaltpläne)
 
         lstThrSchaltpläne.Add(New trdSchaltplan)
         lstThrSchaltpläne.Last.strOrdnerArbeiten = strMySchaltplanFolder
@@ -164,8 +166,8 @@ Class PDF_Datenblatt
         lstThrSchaltpläne.Last.imgLogo = lstMyLogos(0).Clone
         lstThrSchaltpläne.Last.objBrushText = New XSolidBrush(XColors.Black)
         lstThrSchaltpläne.Last.objXPen = New XPen(XColor.FromArgb(objMyFarben.HyGrün.R, objMyFarben.HyGrün.G, objMyFarben.HyGrün.B), 1)
-        lstThrSchaltpläne.Last._Start({"SLE", "none", strMySpracheSchaltplan, "none"}, lstMySchaltpläne)
         AddHandler lstThrSchaltpläne.Last.e_ReportProgressGesamt, AddressOf Thrd_Progress
+        lstThrSchaltpläne.Last._Start({"SLE", "none", strMySpracheSchaltplan, "none"}, lstMySchaltpläne)
 
         lstThrSchaltpläne.Add(New trdSchaltplan)
         lstThrSchaltpläne.Last.strOrdnerArbeiten = strMySchaltplanFolder
@@ -175,8 +177,8 @@ Class PDF_Datenblatt
         lstThrSchaltpläne.Last.imgLogo = lstMyLogos(0).Clone
         lstThrSchaltpläne.Last.objBrushText = New XSolidBrush(XColors.Black)
         lstThrSchaltpläne.Last.objXPen = New XPen(XColor.FromArgb(objMyFarben.HyGrün.R, objMyFarben.HyGrün.G, objMyFarben.HyGrün.B), 1)
-        lstThrSchaltpläne.Last._Start({"MSE", "none", strMySpracheSchaltplan, "none"}, lstMySchaltpläne)
         AddHandler lstThrSchaltpläne.Last.e_ReportProgressGesamt, AddressOf Thrd_Progress
+        lstThrSchaltpläne.Last._Start({"MSE", "none", strMySpracheSchaltplan, "none"}, lstMySchaltpläne)
 
         lstThrSchaltpläne.Add(New trdSchaltplan)
         lstThrSchaltpläne.Last.strOrdnerArbeiten = strMySchaltplanFolder
@@ -186,8 +188,8 @@ Class PDF_Datenblatt
         lstThrSchaltpläne.Last.imgLogo = lstMyLogos(0).Clone
         lstThrSchaltpläne.Last.objBrushText = New XSolidBrush(XColors.Black)
         lstThrSchaltpläne.Last.objXPen = New XPen(XColor.FromArgb(objMyFarben.HyGrün.R, objMyFarben.HyGrün.G, objMyFarben.HyGrün.B), 1)
-        lstThrSchaltpläne.Last._Start({"FLE", "none", strMySpracheSchaltplan, "none"}, lstMySchaltpläne)
         AddHandler lstThrSchaltpläne.Last.e_ReportProgressGesamt, AddressOf Thrd_Progress
+        lstThrSchaltpläne.Last._Start({"FLE", "none", strMySpracheSchaltplan, "none"}, lstMySchaltpläne)
 
         ' Join blocks until every worker has finished. Only then are the results read, so
         ' lstFertig is never read while a worker is still filling it.
@@ -287,11 +289,12 @@ Class PDF_Datenblatt
             If bMyStop Then Exit For
         Next
         lstExcelFiles = Nothing
-        xlWorkBook.Close()
+        ' Without a workbook in the folders there is none to close.
+        If Not IsNothing(xlWorkBook) Then xlWorkBook.Close()
         xlApp.UserControl = True
         xlApp.Quit()
 
-        Marshal.ReleaseComObject(xlWorkBook)
+        If Not IsNothing(xlWorkBook) Then Marshal.ReleaseComObject(xlWorkBook)
         Marshal.ReleaseComObject(xlWorkBooks)
         Marshal.ReleaseComObject(xlApp)
         ' Reports False when the run was stopped.
@@ -309,19 +312,10 @@ Class PDF_Datenblatt
         Dim xlWorkSheet As Excel.Worksheet = Nothing
         Dim xlSheets As Excel.Sheets = Nothing
         Dim xlRange As Excel.Range = Nothing
+        ' The use cases rebuild no datasheet, so the PDFs in the document folder stay.
         If strMyPath = "" Then
             If Not Directory.Exists(strMyDocFolder) Then
                 Directory.CreateDirectory(strMyDocFolder)
-            Else
-                For Each strFile In Directory.GetFiles(strMyDocFolder)
-                    If InStr(strFile, ".pdf") > 0 Then
-                        Try
-                            System.IO.File.Delete(strFile)
-                        Catch
-                            MsgBox("Kann folgende Datei nicht löschen: " & strFile, MsgBoxStyle.Critical)
-                        End Try
-                    End If
-                Next
             End If
         End If
 
@@ -613,6 +607,7 @@ Class PDF_Datenblatt
                     ' the English one from column 3, and is shared by all eight documents.
                     Dim objImage As XImage = Erstelle_Bild_laden(intZeile, inArray, xlWorkSheet, strMySaveAS, 2)
                     Dim objImageEng As XImage = Erstelle_Bild_laden(intZeile, inArray, xlWorkSheet, strMySaveAS, 3)
+                    Dim objImageDeu As XImage = objImage
 
                     For Each objDokContainer In lstMyDokumente
                         With objDokContainer
@@ -624,6 +619,8 @@ Class PDF_Datenblatt
                             ' (intSprache 2) coming first in lstMyDokumente, because objImage
                             ' stays overwritten for the rest of the loop.
                             If Not IsNothing(objImageEng) And Not .intSprache = 2 Then objImage = objImageEng
+                            ' A picture that was not found has been reported and is left out.
+                            If IsNothing(objImage) Then Continue For
                             .yPos = Erstelle_Bild(intZeile, inArray, .gfxSeite, .yPos, xlWorkSheet, strMySaveAS, .intSprache, objImage)
                             If .yPos > 900 Then
                                 .gfxSeite.Dispose()
@@ -634,7 +631,7 @@ Class PDF_Datenblatt
                             End If
                         End With
                     Next
-                    If Not IsNothing(objImage) Then objImage.Dispose()
+                    If Not IsNothing(objImageDeu) Then objImageDeu.Dispose()
                     If Not IsNothing(objImageEng) Then objImageEng.Dispose()
                     GoTo _1ms
                 Case "##Tabelle##"
@@ -1059,12 +1056,12 @@ weiter:
                 ' date.
                 Dim strSeitenzahl As String = .objDatenblatt.strKürzel & " " & Date.Now.ToString("dd.MM.yyyy")
                 sctTextFormat.rectPosition.Width = gfx.MeasureString(strSeitenzahl, fntMySeitenZahl).Width
-                sctTextFormat.rectPosition.X = objContainer.intSeitenBreite - sctTextFormat.rectPosition.Width
+                sctTextFormat.rectPosition.X = cEinzugLinks + objContainer.intSeitenBreite - sctTextFormat.rectPosition.Width
                 sctTextFormat.Alignment = XParagraphAlignment.Right
                 modGlobalLib.PDF_SchreibeText(strSeitenzahl, sctTextFormat, gfx)
 
                 ' Entwurfszeichen
-                If .objDatenblatt.strFreigabeTechnik = "" And .objDatenblatt.strFreigabeTechnik = "" Then
+                If .objDatenblatt.strFreigabeTechnik = "" Or .objDatenblatt.strFreigabeVertrieb = "" Then
                     ' Drehen
                     gfx.TranslateTransform(objPage.Width / 2, objPage.Height / 2)
                     ' Rotates around the page centre by the angle of the diagonal, so

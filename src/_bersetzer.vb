@@ -236,11 +236,12 @@ Public Class Übersetzer
 		If dicMySprache.ContainsKey(strTextDeutsch) = True Then
 			strODER = GetTextSprache(strTextDeutsch, dicMySprache.Item(strTextDeutsch), objSprache)
 		Else
-			' An unknown text with the German default returns "".
+			' An unknown text with the German default returns "", with another default the text
+			' itself, as the table has no translation of it.
 			If enDefault = Sprachen.deutsch Then
 
 			Else
-				strODER = GetTextSprache(strTextDeutsch, dicMySprache.Item(strTextDeutsch), enDefault)
+				strODER = strTextDeutsch
 			End If
 		End If
 		Return strODER

@@ -189,6 +189,7 @@ Public Class trdSchaltplan
 			objLegende.Schreibe_Legende(objSchalplanContainer.gfxSeite, strOrdnerArbeiten, arrLegende_M_O, objSchaltplan, objSchalplanContainer.yPos, strSprache)
 			objLegende.Schreibe_Legende(objSchalplanContainer.gfxSeite, strOrdnerArbeiten, arrLegende_M, objSchaltplan, objSchalplanContainer.yPos, strSprache)
 			objSchalplanContainer.gfxSeite.Dispose()
+			bitLeistung.Dispose()
 			bitLeistung = Nothing
 		End If
 		objSchalplanContainer.objPDFSharp.AddPage(New PdfSharp.Pdf.PdfPage)
@@ -223,6 +224,8 @@ Public Class trdSchaltplan
 			Anhängen_Schaltplan(objSchalplanContainer.objDatenblatt.strName & "_" & strSprache & ".pdf", objSchalplanContainer)
 			lstFertig.Add(objSchalplanContainer.objDatenblatt)
 		End If
+		bitPlatine.Dispose()
+		bitWasser.Dispose()
 		bitPlatine = Nothing
 		bitWasser = Nothing
 
@@ -269,7 +272,7 @@ Public Class trdSchaltplan
 
 			Dim strDate As String = objSchalplanContainer.objDatenblatt.strKürzel & " " & DateTime.Now.ToString("dd.MM.yyyy")
 			objFormat.rectPosition.Width = gfx.MeasureString(strDate, fntMySeitenZahl).Width
-			objFormat.rectPosition.X = objSchalplanContainer.intSeitenBreite - objFormat.rectPosition.Width
+			objFormat.rectPosition.X = cEinzugLinks + objSchalplanContainer.intSeitenBreite - objFormat.rectPosition.Width
 			objFormat.Alignment = XParagraphAlignment.Right
 			modGlobalLib.PDF_SchreibeText(strDate, objFormat, gfx)
 

@@ -9,8 +9,8 @@ Public Class DatenblattTests
     ''' <summary>
     ''' A program folder with one workbook in 3_Ablage\Produkte: sheet 2 holds the footers in row 2,
     ''' below a header row; sheet "Eins" a released datasheet of two pages with a picture of its own
-    ''' folder, sheet "Zwei" an unreleased one page with a picture from 2_GlobaleAblage. Japanese
-    ''' has no file name.
+    ''' folder, sheet "Zwei" one page released by Technik alone with a picture from 2_GlobaleAblage.
+    ''' Japanese has no file name.
     ''' </summary>
     Private Function Programmordner() As String
         Dim strApp = NeuerOrdner()
@@ -46,7 +46,7 @@ Public Class DatenblattTests
         Zeile("##Style##", Function(s) strStyle)
         Zeile("##Gruppe##", Function(s) "Gruppe")
         Zeile("##Kategorie##", Function(s) "Kategorie")
-        Zeile("##Freigabe_Technik##", Function(s) strFreigabe)
+        Zeile("##Freigabe_Technik##", Function(s) "ja")
         Zeile("##Freigabe_Vertrieb##", Function(s) strFreigabe)
         Zeile("##Dateiname##", Function(s) If(s = "jp", "", objBlatt.Name & "_" & s))
         Zeile("##Kürzel##", Function(s) "DB-" & objBlatt.Name)
@@ -130,6 +130,24 @@ Public Class DatenblattTests
     End Sub
 
     <Fact>
+    Sub Datenblatt_Create_meldet_das_Ende_auch_ohne_Mappe_und_Fehler_der_Liste()
+        Dim strApp = NeuerOrdner()
+        Directory.CreateDirectory(Path.Combine(strApp, "3_Ablage", "Leer"))
+        Dim strListe = Path.Combine(strApp, "Documents", "Documents.bin")
+
+        Assert.True(Erstelle(strApp))
+        Assert.True(File.Exists(strListe))
+
+        ' A list that cannot be read is not taken for an empty one.
+        File.WriteAllText(strListe, "kaputt")
+        Assert.ThrowsAny(Of Exception)(Sub() Call New PDF(strApp).PDFLst_Load())
+        ' A list that cannot be saved makes the run report False.
+        File.Delete(strListe)
+        Directory.CreateDirectory(strListe)
+        Assert.False(Erstelle(strApp))
+    End Sub
+
+    <Fact>
     Sub Datenblatt_CreateStop_beendet_das_Blatt_und_laesst_den_Rest()
         Dim strApp = Programmordner()
         Dim objPDF As New PDF(strApp)
@@ -152,6 +170,10 @@ Public Class DatenblattTests
         Directory.CreateDirectory(strDesktop)
         Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", strDesktop)
         Dim strUseCase = Path.Combine(strDesktop, "UseCase.xlsx")
+        ' The datasheets of an earlier run stay.
+        Dim strDatenblatt = Path.Combine(strApp, "Documents", "DE_Eins_de.pdf")
+        Directory.CreateDirectory(Path.GetDirectoryName(strDatenblatt))
+        File.WriteAllText(strDatenblatt, "")
 
         Call New PDF(strApp).Anwendungsfall_Create()
 
@@ -174,5 +196,6 @@ Public Class DatenblattTests
             Assert.Equal({"Zwei_de", "Anwendung Zwei de", "Funktion Zwei de", ""}, Zeile(3))
             Assert.True(objBlatt.Cell(4, 1).IsEmpty)
         End Using
+        Assert.True(File.Exists(strDatenblatt))
     End Sub
 End Class

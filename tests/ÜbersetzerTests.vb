@@ -17,6 +17,7 @@ Public Class ÜbersetzerTests
         Assert.Equal("Säkring", objÜbersetzer.Uebersetze_In("Sicherung", Übersetzer.Sprachen.schwedisch))
         Assert.Equal("Scheda principale", objÜbersetzer.Uebersetze_In("Hauptplatine", Übersetzer.Sprachen.italienisch))
         Assert.Equal("", objÜbersetzer.Uebersetze_In("Unbekannt", Übersetzer.Sprachen.englisch))
+        Assert.Equal("Unbekannt", objÜbersetzer.Uebersetze_In("Unbekannt", Übersetzer.Sprachen.englisch, Übersetzer.Sprachen.englisch))
     End Sub
 
     <Fact>

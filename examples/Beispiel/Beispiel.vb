@@ -19,7 +19,11 @@ Module Beispiel
             Return 1
         End If
         objPDF = New PDF(args(0))
-        objPDF.PDFLst_Load()
+        Try
+            objPDF.PDFLst_Load()
+        Catch ex As Exception
+            Console.WriteLine("Liste nicht lesbar: " & ex.Message)
+        End Try
         Select Case args(1)
             Case "datenblatt"
                 objPDF.Datenblatt_Create(If(args.Length > 2, args(2), ""))
