@@ -51,12 +51,12 @@ Public Class PDF
         strMySchaltplanFile = strMyDocFolder & "\Schaltplan.bin"
         objMyPDF_Datenblatt.strMySchaltplanFolder = strMySchaltplanFolder
 
-        For AI1 = 0 To MyKey.Length - 1
-            MyKey(AI1) = AI1 * 2 + 7
+        For i = 0 To MyKey.Length - 1
+            MyKey(i) = i * 2 + 7
         Next
 
-        For AI1 = 0 To MyIv.Length - 1
-            MyIv(AI1) = AI1 * 3
+        For i = 0 To MyIv.Length - 1
+            MyIv(i) = i * 3
         Next
     End Sub
 
@@ -174,11 +174,9 @@ Public Class PDF
 
                 Dim cs As New CryptoStream(fs, rij.CreateDecryptor(MyKey, MyIv), CryptoStreamMode.Read)
                 Dim sr As New StreamReader(cs)
-                Dim MyStrEnc As String = ""
-                MyStrEnc = sr.ReadToEnd()
+                Dim MyStrEnc As String = sr.ReadToEnd()
 
-                Dim MyArrayOrig(MyStrEnc.Length) As Byte
-                MyArrayOrig = Encoding.UTF8.GetBytes(MyStrEnc)
+                Dim MyArrayOrig As Byte() = Encoding.UTF8.GetBytes(MyStrEnc)
                 Dim ms As New MemoryStream(MyArrayOrig)
                 objObject = xml.Deserialize(ms)
 
@@ -190,7 +188,6 @@ Public Class PDF
             ' Only a missing list starts empty. A list that cannot be read goes to the caller,
             ' so that no empty list is saved over it.
         Catch When Not File.Exists(strFileName)
-            objObject = Nothing
             objObject = New PDF_Liste
         End Try
 
@@ -256,16 +253,16 @@ Public Class PDF
 
 #End Region
 
-    Private Sub objMyPDF_Datenblatt_RpoertProgressDatei(intProgress As Integer, intProgressMax As Integer, strFile As String) Handles objMyPDF_Datenblatt.ReportProgressDatei
+    Private Sub objMyPDF_Datenblatt_ReportProgressDatei(intProgress As Integer, intProgressMax As Integer, strFile As String) Handles objMyPDF_Datenblatt.ReportProgressDatei
         RaiseEvent ReportProgressDatei(intProgress, intProgressMax, strFile)
     End Sub
 
-    Private Sub objMyPDF_Datenblatt_RpoertProgressDatei(intProgress As Integer) Handles objMyPDF_Datenblatt.ReportProgressSchaltpläne
+    Private Sub objMyPDF_Datenblatt_ReportProgressSchaltpläne(intProgress As Integer) Handles objMyPDF_Datenblatt.ReportProgressSchaltpläne
         RaiseEvent ReportProgressSchaltpläne(intProgress)
 
     End Sub
 
-    Private Sub objMyPDF_Datenblatt_RpoertProgressGesamt(intProgress As Integer, intProgressMax As Integer) Handles objMyPDF_Datenblatt.ReportProgressGesamt
+    Private Sub objMyPDF_Datenblatt_ReportProgressGesamt(intProgress As Integer, intProgressMax As Integer) Handles objMyPDF_Datenblatt.ReportProgressGesamt
         RaiseEvent ReportProgressGesamt(intProgress, intProgressMax)
     End Sub
 End Class
