@@ -38,7 +38,7 @@ Public Class Lib_Global
         Dim img As XImage
 
         ' Height/width ratio, so the logo keeps its proportions at any fixed width.
-        ratio = CDbl(objDokContainer.imgLogo.Height) / CDbl(objDokContainer.imgLogo.Width)
+        ratio = objDokContainer.imgLogo.Height / objDokContainer.imgLogo.Width
 
         Dim mem As New IO.MemoryStream
         objDokContainer.imgLogo.Save(mem, System.Drawing.Imaging.ImageFormat.Jpeg)
@@ -80,7 +80,7 @@ Public Class Lib_Global
         ' The returned start position lies a quarter of the heading font height below the rule.
         ergebnis = objDokContainer.yPos
 
-        ratio = CDbl(objDokContainer.imgBalken.Height / CDbl(objDokContainer.imgBalken.Width))
+        ratio = objDokContainer.imgBalken.Height / objDokContainer.imgBalken.Width
 
         img.Dispose()
         mem.Dispose()
@@ -208,7 +208,6 @@ Public Class Lib_Global
                 ergebnis = .rectPosition.Height
                 gfxLayout.Alignment = .Alignment
                 gfxLayout.DrawString(strText, .objFont, .brushText, .rectPosition, XStringFormats.TopLeft)
-                Dim seitenumbruch As Boolean = False
             Else
                 Dim Zeilen() As String
                 Zeilen = GetZeilen(strText)
@@ -221,7 +220,6 @@ Public Class Lib_Global
                         .rectPosition.Height = gfx.MeasureString(Zeilen(Zeile), .objFont).Height
                         gfxLayout.Alignment = .Alignment
                         gfxLayout.DrawString(Zeilen(Zeile), .objFont, .brushText, .rectPosition, XStringFormats.TopLeft)
-                        Dim seitenumbruch As Boolean = False
                         .rectPosition.Y += .rectPosition.Height
                     Else
                         Dim strWörter() As String
@@ -239,7 +237,6 @@ Public Class Lib_Global
                                 .rectPosition.Height = gfx.MeasureString(strZeile, .objFont).Height
                                 gfxLayout.Alignment = .Alignment
                                 gfxLayout.DrawString(strZeile, .objFont, .brushText, .rectPosition, XStringFormats.TopLeft)
-                                Dim seitenumbruch As Boolean = False
                                 .rectPosition.Y += .rectPosition.Height
                                 strZeile = strWörter(Wort) & " "
                             End If
@@ -249,7 +246,6 @@ Public Class Lib_Global
                                 .rectPosition.Height = gfx.MeasureString(strZeile, .objFont).Height
                                 gfxLayout.Alignment = .Alignment
                                 gfxLayout.DrawString(strZeile, .objFont, .brushText, .rectPosition, XStringFormats.TopLeft)
-                                Dim seitenumbruch As Boolean = False
                                 .rectPosition.Y += .rectPosition.Height
                             End If
                         Next
@@ -269,9 +265,7 @@ Public Class Lib_Global
         Dim strHilf As String = strText.Replace(ControlChars.CrLf, "~")
         strHilf = strHilf.Replace(vbLf, "~")
         ' Empty text yields one empty element.
-        Dim strHilf2() As String = strHilf.Split("~"c)
-
-        Return strHilf2
+        Return strHilf.Split("~"c)
 
     End Function
 
