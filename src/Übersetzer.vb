@@ -136,7 +136,6 @@ Public Class Übersetzer
 				Try
 					dicMySprache.Add(arrSpalte(1).ToString, objTemp)
 				Catch ex As Exception
-					Dim strTest As String = "Test"
 				End Try
 
 			End If
@@ -205,46 +204,46 @@ Public Class Übersetzer
 	''' current language falls back to the German column.
 	''' </summary>
 	Public Function Uebersetze(ByVal strText As String) As String
-		Dim strODER As String = strText
+		Dim strÜbersetzung As String = strText
 
 		If IsNothing(strText) Then
 			Exit Function
 		End If
 
 		If dicMySprache.ContainsKey(strText) Then
-			strODER = GetTextSprache(strText, dicMySprache.Item(strText), objMySprache)
+			strÜbersetzung = GetTextSprache(strText, dicMySprache.Item(strText), objMySprache)
 		Else
-			strODER = strText
+			strÜbersetzung = strText
 		End If
 
 
-		If strODER = "" Then
-			strODER = Uebersetze_In(strText, Sprachen.deutsch, Sprachen.deutsch)
+		If strÜbersetzung = "" Then
+			strÜbersetzung = Uebersetze_In(strText, Sprachen.deutsch, Sprachen.deutsch)
 		End If
 
-		Return strODER
+		Return strÜbersetzung
 
 	End Function
 
 	Public Function Uebersetze_In(strTextDeutsch As String, ByVal objSprache As Sprachen, Optional enDefault As Sprachen = Sprachen.deutsch) As String
-		Dim strODER As String = ""
+		Dim strÜbersetzung As String = ""
 
 		If IsNothing(strTextDeutsch) Then
-			Return strODER
+			Return strÜbersetzung
 		End If
 
 		If dicMySprache.ContainsKey(strTextDeutsch) = True Then
-			strODER = GetTextSprache(strTextDeutsch, dicMySprache.Item(strTextDeutsch), objSprache)
+			strÜbersetzung = GetTextSprache(strTextDeutsch, dicMySprache.Item(strTextDeutsch), objSprache)
 		Else
 			' An unknown text with the German default returns "", with another default the text
 			' itself, as the table has no translation of it.
 			If enDefault = Sprachen.deutsch Then
 
 			Else
-				strODER = strTextDeutsch
+				strÜbersetzung = strTextDeutsch
 			End If
 		End If
-		Return strODER
+		Return strÜbersetzung
 	End Function
 
 
