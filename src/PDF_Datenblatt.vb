@@ -61,7 +61,7 @@ Class PDF_Datenblatt
     ''' </summary>
     Private Const cDeutsch = 2
     Private Const cEnglisch = 3
-    Private Const cFanzösisch = 4
+    Private Const cFranzösisch = 4
     Private Const cSpanisch = 5
     Private Const cJapanisch = 6
     Private Const cItalienisch = 7
@@ -84,7 +84,7 @@ Class PDF_Datenblatt
     ''' 999 once a block would cross it. It has to stay above the footer position 274.
     ''' </summary>
     Private cMMYMax = 270
-    Private objMyRedBrush = New XSolidBrush(XColor.FromArgb(144, 156, 152, 150))
+    Private objMyRedBrush As New XSolidBrush(XColor.FromArgb(144, 156, 152, 150))
     Private fntMyEntwurf As New XFont("Arial", 80)
     Public Sub New()
         lstMyPenLinie.Add(New XPen(XColor.FromArgb(objMyFarben.HyGrün.R, objMyFarben.HyGrün.G, objMyFarben.HyGrün.B), 1))
@@ -236,12 +236,10 @@ Class PDF_Datenblatt
         Dim xlRange As Excel.Range
         Dim dirArbeiten As New DirectoryInfo(strMyApplicationPath & "\3_Ablage")
         Dim lstExcelFiles As New List(Of Excel.Worksheet)
-        Dim xlArgs(10) As String
         xlApp = New Excel.Application
         xlApp.DisplayAlerts = False
         xlWorkBooks = xlApp.Workbooks
         xlApp.Visible = False
-        Dim intAnzahlFiles As Integer = 0
         RaiseEvent ReportProgressDatei(0, 100, "Lade Dateien")
         For Each dirUnterordner In dirArbeiten.GetDirectories
             If strMyPath = dirUnterordner.FullName Or strMyPath = "" Then
@@ -494,7 +492,6 @@ Class PDF_Datenblatt
             End If
         Next
         Dim intZeile As Integer = 1
-        Dim intSpalte As Integer = 1
         With New Bildbearbeitung
             .Kleiner(strMySaveAS & "\" & xlWorkSheet.Name)
         End With
@@ -503,7 +500,7 @@ Class PDF_Datenblatt
         Do
             Dim strInhalt As String = inArray(intZeile, 1)
             If IsNothing(strInhalt) Then
-                GoTo _1ms
+                GoTo nächsteZeile
             End If
             Dim sAr() As String = strInhalt.Split(vbLf)
             Debug.WriteLine(sAr(0) & ": " & Date.Now.ToString("dd.MM.yyyy HH:mm:ss.fff"))
@@ -633,7 +630,7 @@ Class PDF_Datenblatt
                     Next
                     If Not IsNothing(objImageDeu) Then objImageDeu.Dispose()
                     If Not IsNothing(objImageEng) Then objImageEng.Dispose()
-                    GoTo _1ms
+                    GoTo nächsteZeile
                 Case "##Tabelle##"
                     For Each objDokContainer In lstMyDokumente
                         With objDokContainer
@@ -653,7 +650,7 @@ Class PDF_Datenblatt
                 Case "##ENDE##"
                     Exit Do
             End Select
-_1ms:
+nächsteZeile:
             intZeile += 1
             ' The reported progress value is the ##ENDE## row found above, not the current
             ' row.
@@ -756,9 +753,6 @@ _1ms:
         Dim intMyEinzug As Integer = 0
         strText = inArray(Zeile, objDokContainer.intSprache)
         If IsNothing(strText) Then strText = "*********"
-        If InStr(strText, "|") > 0 Then
-            Dim sSTop As String = ""
-        End If
         sctTextFormat.objFont = fntMyText
         sctTextFormat.rectPosition.X = cEinzugLinks + intMyEinzug
         sctTextFormat.rectPosition.Y = objDokContainer.yPos
@@ -789,61 +783,61 @@ _1ms:
         Erstelle_Bild_laden = Nothing
         Dim objXImage As XImage = Nothing
         Dim strText As String = inArray(Zeile, 1)
-        Dim txt() As String = (strText).Split(CType(vbLf, Char))
+        Dim txt() As String = strText.Split(vbLf)
         ' Layout of the column-1 cell for ##Bild##, one item per line: 0 keyword, 1 X, 2
         ' width, 3 anchor, 4 picture name, 5 line option, 6 optional English picture name. At
         ' least six lines are required.
-        Dim txtImgName() As String = txt(4).Split(CType("|", Char))
+        Dim txtImgName() As String = txt(4).Split("|"c)
         If intSprache = cEnglisch Then
             ' An English picture exists only when the cell has exactly seven lines. Otherwise
             ' Nothing is returned and the caller keeps the German picture.
             If txt.Count = 7 Then
-                txtImgName = txt(6).Split(CType("|", Char))
+                txtImgName = txt(6).Split("|"c)
             Else
                 objXImage = Nothing
                 GoTo weiter
             End If
         End If
 
-        Dim strARdnerName As String = ""
+        Dim strOrdnerName As String = ""
         Dim strImageName As String = ""
 
         ' If the name contains "|", the part after the first "|" is looked up in
         ' 2_GlobaleAblage and the part before it is ignored. A plain name is looked up in the
         ' sheet's own folder below the save path.
         If txtImgName.Count > 1 Then
-            strARdnerName = strMyApplicationPath & "\2_GlobaleAblage\"
+            strOrdnerName = strMyApplicationPath & "\2_GlobaleAblage\"
             strImageName = txtImgName(1)
         Else
-            strARdnerName = strPfad & "\" & xlWorkSheet.Name & "\"
+            strOrdnerName = strPfad & "\" & xlWorkSheet.Name & "\"
             strImageName = txtImgName(0)
         End If
         Dim sImageSavePath As String = ""
-        If Directory.Exists(strARdnerName) Then
-            Dim strFileList As String() = Directory.GetFiles(strARdnerName)
+        If Directory.Exists(strOrdnerName) Then
+            Dim strFileList As String() = Directory.GetFiles(strOrdnerName)
             For Each strFile In strFileList
                 ' The name must contain exactly one dot. Otherwise a message appears for every
                 ' file in the folder, and the search still continues with the part before the
                 ' first dot.
-                If strImageName.Split(CType(".", Char)).Count <> 2 Then
-                    MsgBox("Fehler:" & xlWorkSheet.Name & " Zeile:" & Zeile & "Dateiname:" & strARdnerName)
+                If strImageName.Split("."c).Count <> 2 Then
+                    MsgBox("Fehler:" & xlWorkSheet.Name & " Zeile:" & Zeile & "Dateiname:" & strOrdnerName)
                 End If
                 ' Matches "\" + base name + "." case-insensitively, together with a PNG, BMP,
                 ' JPG or PDF extension anywhere in the path. The first match in directory
                 ' order wins: for "Bild.png", a file "Bild.jpg" is accepted but "Bild2.png" is
                 ' not.
-                If InStr(UCase("\" & Path.GetFileName(strFile)), UCase("\" & strImageName.Split(CType(".", Char))(0)) & ".") > 0 And (InStr(UCase(strFile), UCase(".PNG")) > 0 Or InStr(UCase(strFile), UCase(".BMP")) > 0 Or InStr(UCase(strFile), UCase(".JPG")) > 0 Or InStr(UCase(strFile), UCase(".PDF")) > 0) Then
+                If InStr(UCase("\" & Path.GetFileName(strFile)), UCase("\" & strImageName.Split("."c)(0)) & ".") > 0 And (InStr(UCase(strFile), ".PNG") > 0 Or InStr(UCase(strFile), ".BMP") > 0 Or InStr(UCase(strFile), ".JPG") > 0 Or InStr(UCase(strFile), ".PDF") > 0) Then
                     sImageSavePath = strFile
                     Exit For
                 End If
             Next
         Else
-            MsgBox("Fehler:" & xlWorkSheet.Name & " Zeile:" & Zeile & "Kann folgenden Pfad nicht löschen: " & strARdnerName)
+            MsgBox("Fehler:" & xlWorkSheet.Name & " Zeile:" & Zeile & "Kann folgenden Pfad nicht löschen: " & strOrdnerName)
         End If
 
         ' A missing picture only shows a message, and the function returns Nothing.
         If sImageSavePath = "" Then
-            MsgBox("Fehler:" & xlWorkSheet.Name & " Zeile:" & Zeile & "Kann folgendes Bild nicht finden: " & vbCrLf & strARdnerName & vbCrLf & strImageName)
+            MsgBox("Fehler:" & xlWorkSheet.Name & " Zeile:" & Zeile & "Kann folgendes Bild nicht finden: " & vbCrLf & strOrdnerName & vbCrLf & strImageName)
             Exit Function
         End If
         objXImage = XImage.FromFile(sImageSavePath)
@@ -858,14 +852,13 @@ weiter:
         Debug.WriteLine("Erstelle_Bild  start: " & Date.Now.ToString("dd.MM.yyyy HH:mm:ss.fff"))
         Dim yPosOld As Double = yPos
         Dim strText As String = inArray(Zeile, 1)
-        Dim txt() As String = (strText).Split(CType(vbLf, Char))
+        Dim txt() As String = strText.Split(vbLf)
         Dim intMyX As Integer = txt(1)
-        Dim intMyY As Integer = txt(2)
+        Dim intMyBreite As Integer = txt(2)
         Dim strMyAnker As String = txt(3)
         Dim strMyImageBreak As String = txt(5)
         ' The aspect ratio comes from the pixel size. For example, 800 × 600 px gives 0.75, so
-        ' a width of mmTopnt(80) yields a height of 0.75 × mmTopnt(80). txt(2) is the width
-        ' even though the variable is named intMyY.
+        ' a width of mmTopnt(80) yields a height of 0.75 × mmTopnt(80).
         Dim fImageFactor As Double = objXImage.PixelHeight / objXImage.PixelWidth
         Dim strMyText As String = inArray(Zeile, intSprache)
 
@@ -876,7 +869,7 @@ weiter:
             bTextMitRahmen = False
         End If
 
-        sctTextFormat.rectPosition.Width = mmTopnt(intMyY)                                      ' Breite = Y
+        sctTextFormat.rectPosition.Width = mmTopnt(intMyBreite)
         sctTextFormat.rectPosition.Height = sctTextFormat.rectPosition.Width * fImageFactor     ' Höhe = Breite * Factor
 
         ' "Links" makes the picture end at X, "Mitte" centres it on X, and "Rechts" starts it
@@ -900,7 +893,7 @@ weiter:
             sctTextFormat.objFont = fntMyBildUnterschrift
             sctTextFormat.rectPosition.Y = yPosOld
             ' The caption keeps the picture's X and width and is centred under it.
-            sctTextFormat.rectPosition.Width = mmTopnt(intMyY)
+            sctTextFormat.rectPosition.Width = mmTopnt(intMyBreite)
             sctTextFormat.rectPosition.Height = fntMyBildUnterschrift.Height
             sctTextFormat.Alignment = XParagraphAlignment.Center
             sctTextFormat.brushText = brushMyFußText
@@ -922,7 +915,7 @@ weiter:
         Dim intMyEinzug As Integer = 0
         Dim lstTabelleZeilenLinks As New List(Of List(Of String))
         Dim strTabelleBreite As String = inArray(Zeile, 1)
-        Dim txt() As String = (strTabelleBreite).Split(CType(vbLf, Char))
+        Dim txt() As String = strTabelleBreite.Split(vbLf)
         Dim txtBreite() As String = Split(txt(1), "|")
 
         Dim arrAlignment(txtBreite.Count) As XParagraphAlignment
@@ -976,7 +969,7 @@ weiter:
                 ' "30|50|40", the third column starts at cEinzugLinks + mmTopnt(30) +
                 ' mmTopnt(50).
                 For j = 0 To intSpalte - 1
-                    rectTabelleMitte.X += mmTopnt(CType(txtBreite(j), Integer))
+                    rectTabelleMitte.X += mmTopnt(txtBreite(j))
                 Next
                 rectTabelleMitte.Y = yPos
                 rectTabelleMitte.Width = mmTopnt(txtBreite(intSpalte))
@@ -1073,12 +1066,11 @@ weiter:
                     Dim format As New XStringFormat
                     format.Alignment = XStringAlignment.Near
                     format.LineAlignment = XLineAlignment.Near
-                    Dim brushMyRed As New XSolidBrush(XColor.FromArgb(144, 156, 152, 150))
                     ' Measure the text.
-                    Dim size As XSize = gfx.MeasureString("Entwurf", New XFont("Arial", 80))
+                    Dim size As XSize = gfx.MeasureString("Entwurf", fntMyEntwurf)
                     ' Center the text.
-                    gfx.DrawString("Entwurf", New XFont("Arial", 80),
-                                   brushMyRed, New XPoint((objPage.Width - size.Width) / 2, (objPage.Height - size.Height) / 2), format)
+                    gfx.DrawString("Entwurf", fntMyEntwurf,
+                                   objMyRedBrush, New XPoint((objPage.Width - size.Width) / 2, (objPage.Height - size.Height) / 2), format)
 
                     ' Drehen zurück
                     gfx.TranslateTransform(objPage.Width / 2, objPage.Height / 2)
