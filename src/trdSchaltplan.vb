@@ -90,34 +90,34 @@ Public Class trdSchaltplan
 		objSchalplanContainer.yPos = modGlobalLib.Überschrift(objSchaltplan.strArtikelnummer, objSchalplanContainer)
 		' Every legend starts as Nicht_Gebraucht. Kinds not handled below keep them all
 		' unused.
-		Dim arrLegende_L As Legende.Art = Legende.Art.Nicht_Gebraucht
-		Dim arrLegende_O As Legende.Art = Legende.Art.Nicht_Gebraucht
-		Dim arrLegende_M As Legende.Art = Legende.Art.Nicht_Gebraucht
-		Dim arrLegende_M_L As Legende.Art = Legende.Art.Nicht_Gebraucht
-		Dim arrLegende_M_O As Legende.Art = Legende.Art.Nicht_Gebraucht
-		Dim arrLegende_U_O As Legende.Art = Legende.Art.Nicht_Gebraucht
-		Dim arrLegende_U_M As Legende.Art = Legende.Art.Nicht_Gebraucht
+		Dim enLegende_L As Legende.Art = Legende.Art.Nicht_Gebraucht
+		Dim enLegende_O As Legende.Art = Legende.Art.Nicht_Gebraucht
+		Dim enLegende_M As Legende.Art = Legende.Art.Nicht_Gebraucht
+		Dim enLegende_M_L As Legende.Art = Legende.Art.Nicht_Gebraucht
+		Dim enLegende_M_O As Legende.Art = Legende.Art.Nicht_Gebraucht
+		Dim enLegende_U_O As Legende.Art = Legende.Art.Nicht_Gebraucht
+		Dim enLegende_U_M As Legende.Art = Legende.Art.Nicht_Gebraucht
 		If objSchaltplan.enArt = Schaltplan.Art.Isotherm Then
-			arrLegende_L = Legende.Art.PlatineIso_L
-			arrLegende_O = Legende.Art.PlatineIso_U
-			arrLegende_U_O = Legende.Art.LeistungIso_O
-			arrLegende_U_M = Legende.Art.LeistungIso_U
+			enLegende_L = Legende.Art.PlatineIso_L
+			enLegende_O = Legende.Art.PlatineIso_U
+			enLegende_U_O = Legende.Art.LeistungIso_O
+			enLegende_U_M = Legende.Art.LeistungIso_U
 		End If
 		If objSchaltplan.enArt = Schaltplan.Art.Istoherm_DBL Then
-			arrLegende_L = Legende.Art.PlatineIso_L
-			arrLegende_O = Legende.Art.PlatineIso_U
-			arrLegende_M = Legende.Art.LeistungIso_U
-			arrLegende_U_O = Legende.Art.WasserIso_O_DBL
-			arrLegende_U_M = Legende.Art.WasserIso_U_DBL
+			enLegende_L = Legende.Art.PlatineIso_L
+			enLegende_O = Legende.Art.PlatineIso_U
+			enLegende_M = Legende.Art.LeistungIso_U
+			enLegende_U_O = Legende.Art.WasserIso_O_DBL
+			enLegende_U_M = Legende.Art.WasserIso_U_DBL
 		End If
 		Dim bitWasser As XImage = Nothing
 		' The water image comes from the Zylinder folder unless the kind is Adiabat.
 		Dim strPfadWasserBild As String = strOrdnerArbeiten & "\Zylinder\" & objSchaltplan.strSchpl_Wasser
 		If objSchaltplan.enArt = Schaltplan.Art.Adiabat Then
-			arrLegende_L = Legende.Art.PlatineAdi_L
-			arrLegende_M_L = Legende.Art.PlatineAdi_O
-			arrLegende_M_O = Legende.Art.LeistungAdi_O
-			arrLegende_U_O = Legende.Art.WasserAdi_O
+			enLegende_L = Legende.Art.PlatineAdi_L
+			enLegende_M_L = Legende.Art.PlatineAdi_O
+			enLegende_M_O = Legende.Art.LeistungAdi_O
+			enLegende_U_O = Legende.Art.WasserAdi_O
 			strPfadWasserBild = strOrdnerArbeiten & "\Adiabat\" & objSchaltplan.strSchpl_Wasser
 		End If
 		' Set when any image file is missing. The placeholder is drawn instead and the file
@@ -155,9 +155,9 @@ Public Class trdSchaltplan
 
 		' All legends get the same top position as the image. Each kind places itself from
 		' there.
-		objLegende.Schreibe_Legende(objSchalplanContainer.gfxSeite, strOrdnerArbeiten, arrLegende_L, objSchaltplan, objSchalplanContainer.yPos, strSprache)
-		objLegende.Schreibe_Legende(objSchalplanContainer.gfxSeite, strOrdnerArbeiten, arrLegende_M_L, objSchaltplan, objSchalplanContainer.yPos, strSprache)
-		objLegende.Schreibe_Legende(objSchalplanContainer.gfxSeite, strOrdnerArbeiten, arrLegende_O, objSchaltplan, objSchalplanContainer.yPos, strSprache)
+		objLegende.Schreibe_Legende(objSchalplanContainer.gfxSeite, strOrdnerArbeiten, enLegende_L, objSchaltplan, objSchalplanContainer.yPos, strSprache)
+		objLegende.Schreibe_Legende(objSchalplanContainer.gfxSeite, strOrdnerArbeiten, enLegende_M_L, objSchaltplan, objSchalplanContainer.yPos, strSprache)
+		objLegende.Schreibe_Legende(objSchalplanContainer.gfxSeite, strOrdnerArbeiten, enLegende_O, objSchaltplan, objSchalplanContainer.yPos, strSprache)
 		' The page's XGraphics has to be disposed here, because the footer step later opens a
 		' new one on the same page.
 		objSchalplanContainer.gfxSeite.Dispose()
@@ -186,8 +186,8 @@ Public Class trdSchaltplan
 			recLeistung.Y = objSchalplanContainer.yPos
 			recLeistung.X = cEinzugLinks
 			objSchalplanContainer.gfxSeite.DrawImage(bitLeistung, recLeistung)
-			objLegende.Schreibe_Legende(objSchalplanContainer.gfxSeite, strOrdnerArbeiten, arrLegende_M_O, objSchaltplan, objSchalplanContainer.yPos, strSprache)
-			objLegende.Schreibe_Legende(objSchalplanContainer.gfxSeite, strOrdnerArbeiten, arrLegende_M, objSchaltplan, objSchalplanContainer.yPos, strSprache)
+			objLegende.Schreibe_Legende(objSchalplanContainer.gfxSeite, strOrdnerArbeiten, enLegende_M_O, objSchaltplan, objSchalplanContainer.yPos, strSprache)
+			objLegende.Schreibe_Legende(objSchalplanContainer.gfxSeite, strOrdnerArbeiten, enLegende_M, objSchaltplan, objSchalplanContainer.yPos, strSprache)
 			objSchalplanContainer.gfxSeite.Dispose()
 			bitLeistung.Dispose()
 			bitLeistung = Nothing
@@ -203,8 +203,8 @@ Public Class trdSchaltplan
 		rectWasser.Y = objSchalplanContainer.yPos
 		rectWasser.X = cEinzugLinks
 		objSchalplanContainer.gfxSeite.DrawImage(bitWasser, rectWasser)
-		objLegende.Schreibe_Legende(objSchalplanContainer.gfxSeite, strOrdnerArbeiten, arrLegende_U_O, objSchaltplan, objSchalplanContainer.yPos, strSprache)
-		objLegende.Schreibe_Legende(objSchalplanContainer.gfxSeite, strOrdnerArbeiten, arrLegende_U_M, objSchaltplan, objSchalplanContainer.yPos, strSprache)
+		objLegende.Schreibe_Legende(objSchalplanContainer.gfxSeite, strOrdnerArbeiten, enLegende_U_O, objSchaltplan, objSchalplanContainer.yPos, strSprache)
+		objLegende.Schreibe_Legende(objSchalplanContainer.gfxSeite, strOrdnerArbeiten, enLegende_U_M, objSchaltplan, objSchalplanContainer.yPos, strSprache)
 		objSchalplanContainer.gfxSeite.Dispose()
 		objSchalplanContainer.objDatenblatt.strName = objSchaltplan.strArtikelnummer
 		' "!_" marks a diagram that shows a placeholder, whether from a missing file or from a
@@ -217,7 +217,6 @@ Public Class trdSchaltplan
 			End If
 		End If
 
-		Dim strDatum As String = Date.Now.ToString("yyMMdd")
 		' With an empty name nothing is saved or disposed.
 		If objSchalplanContainer.objDatenblatt.strName <> "" Then
 			' File name is "<name>_<language>.pdf", with any "!_" prefix kept.
@@ -241,14 +240,13 @@ Public Class trdSchaltplan
 	''' disposes the document, so the container cannot be saved again.
 	''' </summary>
 	Public Sub Anhängen_Schaltplan(ByVal strName As String, SchaltplanContainer As DokContainer)
-		Dim objSchalplanContainer As DokContainer = SchaltplanContainer
-		objSchalplanContainer.objPDFSharp.Info.Title = strName
-		objSchalplanContainer.objPDFSharp.Info.Author = "PelleFen"
-		objSchalplanContainer.objPDFSharp.Info.CreationDate = DateTime.Now
+		SchaltplanContainer.objPDFSharp.Info.Title = strName
+		SchaltplanContainer.objPDFSharp.Info.Author = "PelleFen"
+		SchaltplanContainer.objPDFSharp.Info.CreationDate = DateTime.Now
 		' Metadata is set first. A document without pages is neither saved nor disposed.
-		If objSchalplanContainer.objPDFSharp.PageCount = 0 Then Exit Sub
+		If SchaltplanContainer.objPDFSharp.PageCount = 0 Then Exit Sub
 
-		Dim lngSeitenNummer As Integer = 1
+		Dim intSeitenNummer As Integer = 1
 		Dim objFormat As New TextFormat
 		objFormat.objFont = fntMyFußZeile
 		objFormat.rectPosition.Y = mmTopnt(290)
@@ -256,61 +254,59 @@ Public Class trdSchaltplan
 		objFormat.brushText = SchaltplanContainer.objXBrushText
 		objFormat.Unterstreichen = XDashStyle.Custom
 
-		For Each page As PdfPage In objSchalplanContainer.objPDFSharp.Pages
+		For Each page As PdfPage In SchaltplanContainer.objPDFSharp.Pages
 			' Draws on top of the content already on the page.
 			Dim gfx As XGraphics = XGraphics.FromPdfPage(page)
 			objFormat.rectPosition.X = cEinzugLinks
 			objFormat.Alignment = XParagraphAlignment.Left
 			objFormat.rectPosition.Width = gfx.MeasureString(strName, objFormat.objFont).Width
 			modGlobalLib.PDF_SchreibeText(strName, objFormat, gfx)
-			objFormat.rectPosition.Width = gfx.MeasureString(lngSeitenNummer & "/" & objSchalplanContainer.objPDFSharp.Pages.Count, objFormat.objFont).Width
+			objFormat.rectPosition.Width = gfx.MeasureString(intSeitenNummer & "/" & SchaltplanContainer.objPDFSharp.Pages.Count, objFormat.objFont).Width
 			' Centres the page counter in the printable area. For a counter 20 wide, X is the
 			' area's centre minus 10.
 			objFormat.rectPosition.X = (cEinzugLinks + (SchaltplanContainer.intSeitenBreite / 2)) - (objFormat.rectPosition.Width / 2)
 			objFormat.Alignment = XParagraphAlignment.Center
-			modGlobalLib.PDF_SchreibeText(lngSeitenNummer & "/" & objSchalplanContainer.objPDFSharp.Pages.Count, objFormat, gfx)
+			modGlobalLib.PDF_SchreibeText(intSeitenNummer & "/" & SchaltplanContainer.objPDFSharp.Pages.Count, objFormat, gfx)
 
-			Dim strDate As String = objSchalplanContainer.objDatenblatt.strKürzel & " " & DateTime.Now.ToString("dd.MM.yyyy")
+			Dim strDate As String = SchaltplanContainer.objDatenblatt.strKürzel & " " & DateTime.Now.ToString("dd.MM.yyyy")
 			objFormat.rectPosition.Width = gfx.MeasureString(strDate, fntMySeitenZahl).Width
-			objFormat.rectPosition.X = cEinzugLinks + objSchalplanContainer.intSeitenBreite - objFormat.rectPosition.Width
+			objFormat.rectPosition.X = cEinzugLinks + SchaltplanContainer.intSeitenBreite - objFormat.rectPosition.Width
 			objFormat.Alignment = XParagraphAlignment.Right
 			modGlobalLib.PDF_SchreibeText(strDate, objFormat, gfx)
 
-			lngSeitenNummer += 1
+			intSeitenNummer += 1
 			gfx.Dispose()
 		Next
 
 		Dim strPfadAusgabe As String = strOrdnerAusgabe
 
 		'Einsortieren nach Netzspannung
-		If InStr(objSchalplanContainer.objDatenblatt.strName, "LPS") Or InStr(objSchalplanContainer.objDatenblatt.strName, "HPS") Then
+		If InStr(SchaltplanContainer.objDatenblatt.strName, "LPS") Or InStr(SchaltplanContainer.objDatenblatt.strName, "HPS") Then
 
 		Else
 			' "> 3" ignores a code found within the first three characters. A "!_" prefix
 			' moves every position by 2. Each matching code appends one more folder level, so
 			' two codes give nested folders.
-			If InStr(objSchalplanContainer.objDatenblatt.strName, "-A") > 3 Then strPfadAusgabe &= "\A_380-415V_3_[400V]"
-			If InStr(objSchalplanContainer.objDatenblatt.strName, "-B") > 3 Then strPfadAusgabe &= "\B_220-240V_3_[230V]"
-			If InStr(objSchalplanContainer.objDatenblatt.strName, "-C") > 3 Then strPfadAusgabe &= "\C_208-240V_3_[208V]"
-			If InStr(objSchalplanContainer.objDatenblatt.strName, "-G") > 3 Then strPfadAusgabe &= "\G_440-480V_3_[460V]"
-			If InStr(objSchalplanContainer.objDatenblatt.strName, "-H") > 3 Then strPfadAusgabe &= "\H_575-600V_3_[600V]"
-			If InStr(objSchalplanContainer.objDatenblatt.strName, "-J") > 3 Then strPfadAusgabe &= "\J_200V_3"
-			If InStr(objSchalplanContainer.objDatenblatt.strName, "-K") > 3 Then strPfadAusgabe &= "\K_490-510V_3_[500V]"
-			If InStr(objSchalplanContainer.objDatenblatt.strName, "-M") > 3 Then strPfadAusgabe &= "\M_220-240V_1_[230V]"
-			If InStr(objSchalplanContainer.objDatenblatt.strName, "-N") > 3 Then strPfadAusgabe &= "\N_110-130V_1_[120V]"
-			If InStr(objSchalplanContainer.objDatenblatt.strName, "-O") > 3 Then strPfadAusgabe &= "\O_208-240V_1_[208V]"
-			If InStr(objSchalplanContainer.objDatenblatt.strName, "-Q") > 3 Then strPfadAusgabe &= "\Q_220-240V_1_[230V]"
-			If InStr(objSchalplanContainer.objDatenblatt.strName, "-R") > 3 Then strPfadAusgabe &= "\R_380-415V_2_[400V]"
-			If InStr(objSchalplanContainer.objDatenblatt.strName, "-Y") > 3 Then strPfadAusgabe &= "\Y_660-690V_3_[690V]"
+			If InStr(SchaltplanContainer.objDatenblatt.strName, "-A") > 3 Then strPfadAusgabe &= "\A_380-415V_3_[400V]"
+			If InStr(SchaltplanContainer.objDatenblatt.strName, "-B") > 3 Then strPfadAusgabe &= "\B_220-240V_3_[230V]"
+			If InStr(SchaltplanContainer.objDatenblatt.strName, "-C") > 3 Then strPfadAusgabe &= "\C_208-240V_3_[208V]"
+			If InStr(SchaltplanContainer.objDatenblatt.strName, "-G") > 3 Then strPfadAusgabe &= "\G_440-480V_3_[460V]"
+			If InStr(SchaltplanContainer.objDatenblatt.strName, "-H") > 3 Then strPfadAusgabe &= "\H_575-600V_3_[600V]"
+			If InStr(SchaltplanContainer.objDatenblatt.strName, "-J") > 3 Then strPfadAusgabe &= "\J_200V_3"
+			If InStr(SchaltplanContainer.objDatenblatt.strName, "-K") > 3 Then strPfadAusgabe &= "\K_490-510V_3_[500V]"
+			If InStr(SchaltplanContainer.objDatenblatt.strName, "-M") > 3 Then strPfadAusgabe &= "\M_220-240V_1_[230V]"
+			If InStr(SchaltplanContainer.objDatenblatt.strName, "-N") > 3 Then strPfadAusgabe &= "\N_110-130V_1_[120V]"
+			If InStr(SchaltplanContainer.objDatenblatt.strName, "-O") > 3 Then strPfadAusgabe &= "\O_208-240V_1_[208V]"
+			If InStr(SchaltplanContainer.objDatenblatt.strName, "-Q") > 3 Then strPfadAusgabe &= "\Q_220-240V_1_[230V]"
+			If InStr(SchaltplanContainer.objDatenblatt.strName, "-R") > 3 Then strPfadAusgabe &= "\R_380-415V_2_[400V]"
+			If InStr(SchaltplanContainer.objDatenblatt.strName, "-Y") > 3 Then strPfadAusgabe &= "\Y_660-690V_3_[690V]"
 		End If
 
 		' Creates any missing intermediate folders as well.
 		If My.Computer.FileSystem.DirectoryExists(strPfadAusgabe) = False Then My.Computer.FileSystem.CreateDirectory(strPfadAusgabe)
-		objSchalplanContainer.objPDFSharp.Save(strPfadAusgabe & "\" & strName)
+		SchaltplanContainer.objPDFSharp.Save(strPfadAusgabe & "\" & strName)
 
-		objSchalplanContainer.objPDFSharp.Dispose()
-
-		objSchalplanContainer = Nothing
+		SchaltplanContainer.objPDFSharp.Dispose()
 
 		GC.Collect()
 	End Sub
