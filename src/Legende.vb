@@ -172,7 +172,6 @@ Public Class Legende
         Dim strText As String = ""
         sctTextFormat.objFont = fntMyFußZeileFett
         sctTextFormat.rectPosition = rectAssembly
-        sctTextFormat.rectPosition.X = sctTextFormat.rectPosition.X
         ' Each entry takes a bold label line, a two-line text with one line per language, and one
         ' blank line. The Y position accumulates, so a skipped optional entry moves all later ones
         ' up.
@@ -989,7 +988,6 @@ Public Class Legende
 
         sctTextFormat.objFont = fntMyFußZeileFett
         sctTextFormat.rectPosition = rectAssembly
-        sctTextFormat.rectPosition.X = sctTextFormat.rectPosition.X
         sctTextFormat.rectPosition.Y = sctTextFormat.rectPosition.Y + 5
         sctTextFormat.rectPosition.Height = sctTextFormat.objFont.GetHeight
         sctTextFormat.rectPosition.Width = 100
@@ -1502,7 +1500,6 @@ Public Class Legende
         ' applies.
         sctTextFormat.objFont = fntMyFußZeileFett
         sctTextFormat.rectPosition = rectAssembly
-        sctTextFormat.rectPosition.X = sctTextFormat.rectPosition.X
         ' The first entry starts 50 below the box top, not 5 as in PlatineIso_L.
         sctTextFormat.rectPosition.Y = rectAssembly.Y + 50
         sctTextFormat.rectPosition.Height = sctTextFormat.objFont.GetHeight
@@ -1610,14 +1607,14 @@ Public Class Legende
         sctTextFormat.brushBack = Nothing
 
         ' Rahmen um Überschrift und Bild
-        Dim rextRahmen As New XRect
-        rextRahmen = rectAssembly
-        rextRahmen.Y = sctTextFormat.rectPosition.Top
+        Dim rectRahmen As New XRect
+        rectRahmen = rectAssembly
+        rectRahmen.Y = sctTextFormat.rectPosition.Top
         ' The frame starts at the heading's top and adds its height, so it encloses heading and
         ' picture.
-        rextRahmen.Height = rectAssembly.Height + sctTextFormat.objFont.GetHeight
+        rectRahmen.Height = rectAssembly.Height + sctTextFormat.objFont.GetHeight
 
-        Legende_Rahmen(gfxSeite, rextRahmen)
+        Legende_Rahmen(gfxSeite, rectRahmen)
 
         Dim te1 As New TextFormat
         Dim te2 As New TextFormat
@@ -1665,9 +1662,9 @@ Public Class Legende
 
         ' Indent for the contact lines under each X label. It is taken back after each line, so
         ' the next label starts at the column edge again.
-        Dim alina As Byte = 5
-        te1.rectPosition.X += alina
-        te2.rectPosition.X += alina
+        Dim bytEinzug As Byte = 5
+        te1.rectPosition.X += bytEinzug
+        te2.rectPosition.X += bytEinzug
 
         te1.objFont = fntMyFußZeile
         te2.objFont = fntMyFußZeile
@@ -1684,8 +1681,8 @@ Public Class Legende
         te1.rectPosition.Y += te1.rectPosition.Height
         te2.rectPosition.Y += te1.rectPosition.Height
 
-        te1.rectPosition.X -= alina
-        te2.rectPosition.X -= alina
+        te1.rectPosition.X -= bytEinzug
+        te2.rectPosition.X -= bytEinzug
 
         te1.rectPosition.Y += fntMyFußZeile.GetHeight
         te2.rectPosition.Y += fntMyFußZeile.GetHeight
@@ -1716,8 +1713,8 @@ Public Class Legende
         te1.rectPosition.Y += te1.rectPosition.Height
         te2.rectPosition.Y += te1.rectPosition.Height
 
-        te1.rectPosition.X += alina
-        te2.rectPosition.X += alina
+        te1.rectPosition.X += bytEinzug
+        te2.rectPosition.X += bytEinzug
 
         te1.objFont = fntMyFußZeile
         te2.objFont = fntMyFußZeile
@@ -1734,8 +1731,8 @@ Public Class Legende
         te1.rectPosition.Y += te1.rectPosition.Height
         te2.rectPosition.Y += te1.rectPosition.Height
 
-        te1.rectPosition.X -= alina
-        te2.rectPosition.X -= alina
+        te1.rectPosition.X -= bytEinzug
+        te2.rectPosition.X -= bytEinzug
 
 
         te1.objFont = fntMyFußZeile
@@ -1752,8 +1749,8 @@ Public Class Legende
         te1.rectPosition.Y += te1.rectPosition.Height
         te2.rectPosition.Y += te1.rectPosition.Height
 
-        te1.rectPosition.X += alina
-        te2.rectPosition.X += alina
+        te1.rectPosition.X += bytEinzug
+        te2.rectPosition.X += bytEinzug
 
         te1.objFont = fntMyFußZeile
         te2.objFont = fntMyFußZeile
@@ -1769,8 +1766,8 @@ Public Class Legende
         te1.rectPosition.Y += te1.rectPosition.Height
         te2.rectPosition.Y += te1.rectPosition.Height
 
-        te1.rectPosition.X -= alina
-        te2.rectPosition.X -= alina
+        te1.rectPosition.X -= bytEinzug
+        te2.rectPosition.X -= bytEinzug
 
 
         'K20:	Kühlen
@@ -1944,7 +1941,6 @@ Public Class Legende
         Dim te2 As New TextFormat
         sctTextFormat.Alignment = PdfSharp.Drawing.Layout.XParagraphAlignment.Left
         sctTextFormat.rectPosition = rectAssembly
-        sctTextFormat.rectPosition.X = sctTextFormat.rectPosition.X
         ' Rows start 5 above the box top. Each row is two text-font lines high: the bold label in
         ' te1 (55 wide) and the bilingual text in te2 right of it.
         sctTextFormat.rectPosition.Y = sctTextFormat.rectPosition.Y - 5
