@@ -235,7 +235,7 @@ Class PDF_Datenblatt
         Dim xlWorkBook As Excel.Workbook = Nothing
         Dim xlRange As Excel.Range
         Dim dirArbeiten As New DirectoryInfo(strMyApplicationPath & "\3_Ablage")
-        Dim lstExcelFiles As New List(Of Excel.Worksheet)
+        Dim lstExcelSheets As New List(Of Excel.Worksheet)
         xlApp = New Excel.Application
         xlApp.DisplayAlerts = False
         xlWorkBooks = xlApp.Workbooks
@@ -249,44 +249,44 @@ Class PDF_Datenblatt
                     ' comparison is case-sensitive.
                     If InStr(objFile.Name, "Datenblätter") > 0 And objFile.Extension = ".xlsx" And InStr(objFile.Name, "$") = 0 Then
                         xlWorkBook = xlWorkBooks.Open(objFile.FullName)
-                        Dim xlRangeSheet3 As Excel.Range = Nothing
-                        xlRangeSheet3 = xlWorkBook.Sheets(2).UsedRange
+                        Dim xlRangeSheet2 As Excel.Range = Nothing
+                        xlRangeSheet2 = xlWorkBook.Sheets(2).UsedRange
                         Dim intAnzSheet = xlWorkBook.Sheets.Count
                         ' Sheets 1 and 2 are never rendered. Every sheet from 3 on becomes one
                         ' set of datasheets.
                         For inti = 3 To intAnzSheet
-                            lstExcelFiles.Add(xlWorkBook.Sheets(inti))
-                            xlRange = lstExcelFiles.Last.UsedRange
+                            lstExcelSheets.Add(xlWorkBook.Sheets(inti))
+                            xlRange = lstExcelSheets.Last.UsedRange
                             ' Two rows are appended in memory after the last used row. This
                             ' row holds the subfolder path in column 1, and the next one holds
                             ' the footer texts in columns 2 to 9. Datenblatt_Erstellen reads
                             ' them back as the last two rows of the used range, so these row
                             ' numbers assume the used range starts in row 1.
-                            lstExcelFiles.Last.Cells(xlRange.Rows.Count + 1, 1) = dirUnterordner.FullName
+                            lstExcelSheets.Last.Cells(xlRange.Rows.Count + 1, 1) = dirUnterordner.FullName
                             For intiSprache As Integer = 2 To 9
                                 ' The footer texts come from row 2 of sheet 2, one per
                                 ' language column 2 to 9, and are copied onto every datasheet
                                 ' sheet of the same workbook.
-                                lstExcelFiles.Last.Cells(xlRange.Rows.Count + 2, intiSprache).value = xlRangeSheet3.Cells(2, intiSprache).value
+                                lstExcelSheets.Last.Cells(xlRange.Rows.Count + 2, intiSprache).value = xlRangeSheet2.Cells(2, intiSprache).value
                             Next
                         Next
-                        Marshal.ReleaseComObject(xlRangeSheet3)
+                        Marshal.ReleaseComObject(xlRangeSheet2)
                     End If
                 Next
             End If
         Next
 
         ' All workbooks stay open until every sheet has been processed, because the sheet
-        ' objects in lstExcelFiles belong to them.
-        For Each xlWorkSheet In lstExcelFiles
-            RaiseEvent ReportProgressGesamt(lstExcelFiles.IndexOf(xlWorkSheet) + 1, lstExcelFiles.Count)
+        ' objects in lstExcelSheets belong to them.
+        For Each xlWorkSheet In lstExcelSheets
+            RaiseEvent ReportProgressGesamt(lstExcelSheets.IndexOf(xlWorkSheet) + 1, lstExcelSheets.Count)
             Datenblatt_Erstellen(xlWorkSheet)
             Marshal.ReleaseComObject(xlWorkSheet)
             ' Erstellen_Stop takes effect only between sheets; the current sheet always
             ' completes.
             If bMyStop Then Exit For
         Next
-        lstExcelFiles = Nothing
+        lstExcelSheets = Nothing
         ' Without a workbook in the folders there is none to close.
         If Not IsNothing(xlWorkBook) Then xlWorkBook.Close()
         xlApp.UserControl = True
@@ -1047,11 +1047,11 @@ weiter:
                 modGlobalLib.PDF_SchreibeText(intSeitenZahl & "/" & .objPDFSharp.Pages.Count, sctTextFormat, gfx)
                 ' The right-hand part of the page line shows the short code and the creation
                 ' date.
-                Dim strSeitenzahl As String = .objDatenblatt.strKürzel & " " & Date.Now.ToString("dd.MM.yyyy")
-                sctTextFormat.rectPosition.Width = gfx.MeasureString(strSeitenzahl, fntMySeitenZahl).Width
+                Dim strKürzelDatum As String = .objDatenblatt.strKürzel & " " & Date.Now.ToString("dd.MM.yyyy")
+                sctTextFormat.rectPosition.Width = gfx.MeasureString(strKürzelDatum, fntMySeitenZahl).Width
                 sctTextFormat.rectPosition.X = cEinzugLinks + objContainer.intSeitenBreite - sctTextFormat.rectPosition.Width
                 sctTextFormat.Alignment = XParagraphAlignment.Right
-                modGlobalLib.PDF_SchreibeText(strSeitenzahl, sctTextFormat, gfx)
+                modGlobalLib.PDF_SchreibeText(strKürzelDatum, sctTextFormat, gfx)
 
                 ' Entwurfszeichen
                 If .objDatenblatt.strFreigabeTechnik = "" Or .objDatenblatt.strFreigabeVertrieb = "" Then
